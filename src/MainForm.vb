@@ -29,12 +29,14 @@ Public Partial Class MainForm
 		logs = logs & "Host Name: " & strHostName & vbCrLf
 		logs = logs & "IP: " & sAddress & vbCrLf
 		' Deleted first because AppendText would otherwise add to the previous run's output.
+		Err.Clear()
 		If Dir(My.Application.Info.DirectoryPath & "\TFout.txt") <> "" Then
 			Kill(My.Application.Info.DirectoryPath & "\TFout.txt")
 		End if
 		Dim sw As IO.StreamWriter = IO.File.AppendText(My.Application.Info.DirectoryPath & "\TFout.txt")
 		sw.WriteLine(logs)
 		If sw IsNot Nothing Then sw.Dispose()
+		If Err.Number <> 0 Then Environment.ExitCode = 1
 		' Closing the main form ends the application.
 		Me.Close
 		

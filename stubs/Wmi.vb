@@ -1,10 +1,9 @@
 ' Stand-in for WMI (Windows Management Instrumentation), which this machine lacks; built in only where
 ' the build is not on Windows, it answers MainForm's calls from /proc/cpuinfo.
 Module Wmi
-	' Found before Microsoft.VisualBasic's GetObject; any path but "WinMgmts:" is handed on to it.
-	Function GetObject(Optional PathName As String = Nothing, Optional [Class] As String = Nothing) As Object
-		If PathName = "WinMgmts:" Then Return New WmiService
-		Return Interaction.GetObject(PathName, [Class])
+	' Found before Microsoft.VisualBasic's GetObject; serves MainForm's GetObject("WinMgmts:").
+	Function GetObject(PathName As String) As Object
+		Return New WmiService
 	End Function
 End Module
 

@@ -1,7 +1,7 @@
 ' Each test starts the built audit.exe as its users do, from a copy of its folder that holds a stale TFout.txt,
 ' and compares the report with what this machine tells of itself.
 Public Class ReportTests
-	Private Shared Function RunAudit(command As String) As String()
+	Private Shared Function RunAudit(command As String, Optional exitCode As Integer = 0) As String()
 		Dim built As String = Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "src", "bin", "Debug", "net48")
 		Dim folder As String = Directory.CreateTempSubdirectory("audit").FullName
 		For Each builtFile As String In Directory.GetFiles(built)
@@ -12,17 +12,17 @@ Public Class ReportTests
 		start.Environment("MONO_IOMAP") = "all"
 		Using audit As Process = Process.Start(start)
 			Assert.True(audit.WaitForExit(120000), "audit.exe did not end by itself")
-			Assert.Equal(0, audit.ExitCode)
+			Assert.Equal(exitCode, audit.ExitCode)
 		End Using
 		Dim report As String() = File.ReadAllLines(Path.Combine(folder, "TFout.txt"))
 		Directory.Delete(folder, True)
-		Assert.DoesNotContain("stale report", report)
 		Return report
 	End Function
 
 	<Fact>
 	Sub ReplacesTheReportWithThisMachinesFacts()
 		Dim report As String() = RunAudit("xvfb-run -a mono audit.exe")
+		Assert.DoesNotContain("stale report", report)
 
 		Dim cpuinfo As String() = File.ReadAllLines("/proc/cpuinfo")
 		Dim fieldValues = Function(name As String) cpuinfo.Where(Function(l) l.Split(":"c)(0).Trim() = name).Select(Function(l) l.Substring(l.IndexOf(":") + 1).Trim())
@@ -45,5 +45,10 @@ Public Class ReportTests
 	Sub WritesAnEmptyAddressForAHostNameThatResolvesNowhere()
 		Dim report As String() = RunAudit("unshare -u sh -c 'hostname audit-test.invalid; xvfb-run -a mono audit.exe'")
 		Assert.Equal({"Host Name: audit-test.invalid", "IP: "}, report.SkipWhile(Function(l) Not l.StartsWith("Host Name: ")).Take(2))
+	End Sub
+
+	<Fact>
+	Sub EndsWithExitCode1WhereTheReportCannotBeWritten()
+		Assert.Equal({"stale report"}, RunAudit("chmod 555 .; runuser -u nobody -- xvfb-run -a mono audit.exe", 1))
 	End Sub
 End Class
