@@ -28,8 +28,8 @@ Public Partial Class MainForm
 		Dim sAddress As String = System.Net.Dns.GetHostByName(strHostName).AddressList(0).ToString()
 		logs = logs & "Host Name: " & strHostName & vbCrLf
 		logs = logs & "IP: " & sAddress & vbCrLf
-		' Deleted first because AppendText would otherwise add to the previous run's output.
 		Err.Clear()
+		' Deleted first because AppendText would otherwise add to the previous run's output.
 		If Dir(My.Application.Info.DirectoryPath & "\TFout.txt") <> "" Then
 			Kill(My.Application.Info.DirectoryPath & "\TFout.txt")
 		End if
